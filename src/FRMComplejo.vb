@@ -825,6 +825,139 @@ Public Class FRMComplejo
             End If
         End If
     End Sub
+    ''' <summary>
+    ''' Lo elegido en el menú CMS. MenúActual dice de qué puerta viene: 1 misiones, 2 alojamientos,
+    ''' 5 desguace y 8 opciones.
+    ''' </summary>
+    Private Sub CMS_ItemClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs)
+        Dim Índice As Integer = CMS.Items.IndexOf(e.ClickedItem)
+        Dim Texto As String = ""
+
+        CMS.Close()
+        Select Case MenúActual
+            Case 1 'Misión elegida
+                IniciaMisión(TiposPerfilMostrados(Índice))
+            Case 2 'Alojamientos
+                If BloqueoViaje Then
+                    'El viaje: se espera al despegue como a MsgIm en BT_click.
+                    Despegue = Engi.Play2D("Sonidos\Despegue.wav", False, False)
+                    BloqueoOpciones = True
+                    Do Until Despegue.Finished
+                        Application.DoEvents()
+                    Loop
+                    BloqueoOpciones = False
+                    BloqueoViaje = False
+                    Texto = "Tras un largo viaje, la base ha llegado a su nueva zona de trabajo, junto a los planetas y las naves de los " & NombresRazas(Perfil_RazaEnemActual) & "."
+                Else
+                    Select Case Índice
+                        Case 0 'Ver puntuación
+                            Texto = Rangos(Perfil_Rango) & " " & Perfil_Nombre & ": " & Perfil_Puntos & " puntos."
+                        Case 1 'Ver historial de misiones
+                            Texto = "Misiones realizadas: " & Perfil_NumMisionesRealizadas & ". Misiones no completadas: " & Perfil_NumMisionesNoCompletadas & ". Enemigos eliminados: " & Perfil_enemigosMat & ". Objetos recuperados: " & perfil_ORecuperados & "."
+                        Case 2 'Ver Objetos
+                            Texto = "Inventario: " & String.Join(", ", Inventario.ConvertAll(Function(O) O.Nombre)) & "." & vbNewLine & "Almacén: " & String.Join(", ", Almacén.ConvertAll(Function(O) O.Nombre)) & "."
+                            If Inventario.Count = 0 And Almacén.Count = 0 Then Texto = "No tiene ningún objeto."
+                        Case 3 'Recolocar objetos
+                            DlgIntercambio.ShowDialog()
+                            Exit Sub
+                        Case 4 'Ver estado actual
+                            Texto = "Salud: " & Perfil_salud & " por ciento. Escudo: " & Perfil_escudoActual & " de " & Perfil_EscudoMax & " puntos. Créditos: " & Perfil_Créditos & "." & vbNewLine & "Armas:" & vbNewLine
+                            For b As Integer = 1 To 10
+                                If Perfil_Armas(1, b) > 0 Then Texto &= MatArmas(b).nombre & ": " & Perfil_Armas(0, b) & " de munición y " & Perfil_Cargadores(b) & " cargadores." & vbNewLine
+                            Next
+                    End Select
+                End If
+                Leer(Texto, False)
+                MsgBox(Texto, , "Alojamientos")
+            Case 5 'Desguace estelar
+                Regateo(e.ClickedItem.Text)
+            Case 8 'Opciones
+                Select Case Índice
+                    Case 0 'Guardar partida
+                        GuardaPartida()
+                    Case 1 'Cargar partida: la carga es la del menú inicial, que se muestra al cerrar.
+                        Me.Close()
+                        FRMMenuIni.Button2.PerformClick()
+                    Case 2 'Salir de la partida
+                        Me.Close()
+                End Select
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' Crea la nave en el orden que piden los comentarios de Module1, juega la misión en un Form1
+    ''' nuevo y da el reporte, o el fin de la partida si el jugador ha muerto.
+    ''' </summary>
+    Private Sub IniciaMisión(ByVal Código As Integer)
+        Razaenemigos = Perfil_RazaEnemActual
+        fijaTamañoNave()
+        ReDim salasPiso(UBound(NavePisos))
+        ReDim CoorAscensores(3, UBound(NavePisos))
+        CreaMapa()
+        CreaArmasAlien()
+        CreaEnemigos()
+        CreaMuebles()
+        ConectaPlantas()
+        CreaRegalos()
+        AñadeAraknos(Perfil_Rango \ 3)
+        ColocaObjetivo()
+        TipoObjetivo = Código
+        TiposODisponibles.Clear()
+        TiposODisponibles.Add(Código)
+        OConseguido = False
+        OAbortado = False
+        MisiónAbortada = False
+        RegresoLegal = True
+        Misión_EnemigosMat = 0
+
+        TiempoInicio = Now
+        Form1.ShowDialog()
+        My.Forms.Form1 = Nothing
+        TiempoFin = Now
+        TiempoTotal = TiempoFin - TiempoInicio
+
+        If Perfil_salud <= 0 Then
+            GameOver()
+        Else
+            If OConseguido Then Perfil_NumMisionesRealizadas += 1
+            Reporte()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Escribe la partida en el formato que lee FRMMenuIni.Button2_Click: 46 campos unidos por "#".
+    ''' </summary>
+    Private Sub GuardaPartida()
+        Dim GuardarFichero As New SaveFileDialog
+        Dim ElDirectorio As String
+        Dim Campos As New List(Of Object) From {Perfil_Créditos, Perfil_enemigosMat, Perfil_escudoActual, Perfil_EscudoMax, Perfil_MisionesPendientes, Perfil_Nombre, Perfil_NumMisionesNoCompletadas, Perfil_NumMisionesRealizadas, perfil_ORecuperados, Perfil_Puntos, Perfil_Rango, Perfil_RazaEnemActual, Perfil_salud}
+
+        GuardarFichero.Filter = "Partidas de El proyecto|*.sav"
+        GuardarFichero.Title = "Guardar partida"
+        ElDirectorio = Application.StartupPath
+        If Strings.Right(ElDirectorio, 1) <> "\" Then ElDirectorio = ElDirectorio & "\"
+        ElDirectorio = ElDirectorio & "PartidasGuardadas"
+        IO.Directory.CreateDirectory(ElDirectorio)
+        GuardarFichero.InitialDirectory = ElDirectorio
+        GuardarFichero.ShowDialog()
+
+        If GuardarFichero.FileName = "" Then Exit Sub
+
+        For B As Integer = 0 To 9
+            Campos.Add(Perfil_Armas(0, B))
+            Campos.Add(Perfil_Armas(1, B))
+        Next
+        For B As Integer = 0 To 9
+            Campos.Add(Perfil_Cargadores(B))
+        Next
+        Campos.Add(Dificultad)
+        Campos.Add(String.Join("|", Inventario.ConvertAll(Function(O) O.ToString())))
+        Campos.Add(String.Join("|", Almacén.ConvertAll(Function(O) O.ToString())))
+        IO.File.WriteAllText(GuardarFichero.FileName, String.Join("#", Campos))
+
+        Leer("Partida guardada.", False)
+        MsgBox("Partida guardada.", , "Guardar partida")
+    End Sub
     Private Sub Hospital()
         Dim CuantoSale As Integer
         Dim Textohospital As String = ""

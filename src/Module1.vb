@@ -2325,14 +2325,8 @@ Module Module1
             If BuscaSala(MatMuebles(IMueble).X1, MatMuebles(IMueble).Y1) = SalaElegida Then
                 If MatMuebles(IMueble).Nombre <> "Ordenador" Then
                     Select Case TipoNueva
-                        Case 4 ' "un laboratorio"
-                            MatMuebles(IMueble).Nombre = Choose(1 + Int(Rnd() * 6), "Computadora", "Campana de vacío", "analizador biológico", "Analizador ADN", "Vitrina de cultivos", "Una esfera de aspecto extraño")
-                        Case 5 '"una especie de invernadero"
-                            MatMuebles(IMueble).Nombre = Choose(1 + Int(Rnd() * 4), "Depurador biológico", "Vitrina de cultivos", "vitrina atmosférica", "Regulador climático")
-                        Case 6  '"una clínica"
-                            MatMuebles(IMueble).Nombre = Choose(1 + Int(Rnd() * 4), "Plataforma acolchada", "Armario de piezas", "Vitrina de instrumental", "Sistema de limpieza")
-                        Case 9  '"el centro de comunicaciones"
-                            MatMuebles(IMueble).Nombre = Choose(1 + Int(Rnd() * 4), "Holo-mesa central", "Equipo de holo-vigilancia", "equipo de control de dispositivos", "Sistema anti interferencias")
+                        Case 4, 5, 6, 9
+                            MatMuebles(IMueble).Nombre = NombreMueble(TipoNueva)
                     End Select
                 End If
             End If
@@ -2410,6 +2404,67 @@ Module Module1
                 End If
             End If
         Next
+    End Sub
+
+    ''' <summary>
+    ''' Un nombre de mueble para una sala del tipo dado; "Ordenador" para los tipos sin lista propia.
+    ''' </summary>
+    Function NombreMueble(ByVal Tipo As Integer) As String
+        Select Case Tipo
+            Case 4 ' "un laboratorio"
+                Return Choose(1 + Int(Rnd() * 6), "Computadora", "Campana de vacío", "analizador biológico", "Analizador ADN", "Vitrina de cultivos", "Una esfera de aspecto extraño")
+            Case 5 '"una especie de invernadero"
+                Return Choose(1 + Int(Rnd() * 4), "Depurador biológico", "Vitrina de cultivos", "vitrina atmosférica", "Regulador climático")
+            Case 6  '"una clínica"
+                Return Choose(1 + Int(Rnd() * 4), "Plataforma acolchada", "Armario de piezas", "Vitrina de instrumental", "Sistema de limpieza")
+            Case 9  '"el centro de comunicaciones"
+                Return Choose(1 + Int(Rnd() * 4), "Holo-mesa central", "Equipo de holo-vigilancia", "equipo de control de dispositivos", "Sistema anti interferencias")
+        End Select
+        Return "Ordenador"
+    End Function
+
+    ''' <summary>
+    ''' Una celda interior libre de la sala: suelo sin enemigo, sin mueble y sin puerta alrededor.
+    ''' </summary>
+    Sub CeldaLibre(ByVal NumSala As Integer, ByRef X As Integer, ByRef Y As Integer)
+        With MatSalas(NumSala)
+            Do
+                X = .x1 + 1 + Int(Rnd() * (.x2 - .x1 - 1))
+                Y = .y1 + 1 + Int(Rnd() * (.y2 - .y1 - 1))
+            Loop While Mapa(X, Y) <> 0 Or Ocupado(X, Y, 1, 1)
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Un mueble de una celda en cada sala desde la 2. Va antes de ConectaPlantas y CreaRegalos.
+    ''' </summary>
+    Sub CreaMuebles()
+        Dim X As Integer, Y As Integer
+        ReDim MatMuebles(0)
+        For Sala As Integer = 2 To UBound(MatSalas)
+            CeldaLibre(Sala, X, Y)
+            ReDim Preserve MatMuebles(UBound(MatMuebles) + 1)
+            MatMuebles(UBound(MatMuebles)) = New TMueble(NombreMueble(MatSalas(Sala).Tipo))
+            With MatMuebles(UBound(MatMuebles))
+                .Id = UBound(MatMuebles)
+                .X1 = X
+                .X2 = X
+                .Y1 = Y
+                .Y2 = Y
+            End With
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' El objetivo va en la última sala de la planta más honda que los ascensores unen a la planta 0.
+    ''' </summary>
+    Sub ColocaObjetivo()
+        Dim Planta As Integer = 0
+        Do While Planta < UBound(NavePisos)
+            If CoorAscensores(0, Planta) <= 0 Then Exit Do
+            Planta += 1
+        Loop
+        CeldaLibre(salasPiso(Planta), XObjetivo, YObjetivo)
     End Sub
 
     'Crea 3 piezas con placas blindadas, articulaciones, 

@@ -19,7 +19,7 @@ Module ModuleEncriptar
                 carac2 = carac2 - carac1
             End If
 
-            cadena = cadena & Chr(carac2)
+            cadena = cadena & ChrW(carac2)
         Next
         Encriptar = cadena
     End Function

@@ -1,0 +1,115 @@
+' Test helpers. Each test runs again in a process of its own (this assembly's Main), started from
+' the build folder: there Application.StartupPath is the folder that holds the program and its
+' sounds, as when the player starts it, and every test starts from fresh forms and globals.
+' There, what the stand-ins print is captured and modal dialogs are answered from a queue.
+Imports System.Threading
+Imports System.Reflection
+Imports System.Diagnostics
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Module Ayudante
+    ''' <summary>What the sound and speech stand-ins printed during the test.</summary>
+    Public Salida As New StringWriter
+    Private Respuestas As New List(Of Func(Of Form, Boolean))
+    Private WithEvents Vigía As System.Windows.Forms.Timer
+    Private EnElHijo As Boolean = False
+
+    ''' <summary>The program's default form instances (My.Forms of El proyecto).</summary>
+    Friend ReadOnly Property Formas As El_proyecto.My.MyProject.MyForms
+        Get
+            Return El_proyecto.My.MyProject.Forms
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' In xunit's process, runs the calling test in a process of its own and returns True. In that
+    ''' process it returns False, and the test goes on.
+    ''' </summary>
+    Public Function Aparte() As Boolean
+        If EnElHijo Then Return False
+        Dim Método = New StackFrame(1).GetMethod()
+        Dim Exe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ElproyectoTests.exe")
+        Dim Inicio As New ProcessStartInfo("mono", """" & Exe & """ " & Método.DeclaringType.FullName & " " & Método.Name) With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = Path.GetDirectoryName(Exe)}
+        Using Proceso = Process.Start(Inicio)
+            Dim Texto = Proceso.StandardOutput.ReadToEndAsync()
+            If Not Proceso.WaitForExit(120000) Then Proceso.Kill()
+            Proceso.WaitForExit()
+            Assert.True(Proceso.ExitCode = 0, Texto.Result)
+        End Using
+        Return True
+    End Function
+
+    <STAThread>
+    Public Function Main(ByVal Args As String()) As Integer
+        Dim Consola = Console.Out
+        EnElHijo = True
+        Console.SetOut(Salida)
+        Vigía = New System.Windows.Forms.Timer With {.Interval = 30}
+        Vigía.Start()
+        Try
+            Dim Clase = Type.GetType(Args(0))
+            Clase.GetMethod(Args(1)).Invoke(Activator.CreateInstance(Clase), Nothing)
+            Return 0
+        Catch ex As TargetInvocationException
+            Consola.WriteLine(ex.InnerException.ToString())
+            Return 1
+        Finally
+            Consola.WriteLine(Salida.ToString())
+        End Try
+    End Function
+
+    ''' <summary>The next modal dialog (the topmost modal form) is handed to Respuesta; when it returns True the answer is used up.</summary>
+    Public Sub Responde(ByVal Respuesta As Func(Of Form, Boolean))
+        Respuestas.Add(Respuesta)
+    End Sub
+
+    ''' <summary>A message box answered with a button.</summary>
+    Public Sub Contesta(ByVal Botón As DialogResult)
+        Responde(Function(F)
+                     If Not F.GetType().Name.Contains("MessageBox") Then Return False
+                     F.DialogResult = Botón
+                     Return True
+                 End Function)
+    End Sub
+
+    ''' <summary>An input box answered with a text.</summary>
+    Public Sub Escribe(ByVal Texto As String)
+        Responde(Function(F)
+                     Dim Caja = Controles(F).OfType(Of TextBox).FirstOrDefault()
+                     If Caja Is Nothing Or F.GetType().Name.Contains("MessageBox") Then Return False
+                     Caja.Text = Texto
+                     F.DialogResult = DialogResult.OK
+                     Return True
+                 End Function)
+    End Sub
+
+    Private Sub Vigía_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Vigía.Tick
+        If Respuestas.Count = 0 Then Exit Sub
+        Dim Modal As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(F) F.Modal And F.Visible)
+        If Modal Is Nothing Then Exit Sub
+        Dim Respuesta = Respuestas(0)
+        Respuestas.RemoveAt(0)
+        If Not Respuesta(Modal) Then Respuestas.Insert(0, Respuesta)
+    End Sub
+
+    Public Function Controles(ByVal C As Control) As IEnumerable(Of Control)
+        Return C.Controls.Cast(Of Control).SelectMany(Function(H) {H}.Concat(Controles(H)))
+    End Function
+
+    ''' <summary>Pumps messages until the condition holds.</summary>
+    Public Sub Espera(ByVal Condición As Func(Of Boolean), Optional ByVal Segundos As Integer = 20)
+        Dim Límite = DateTime.Now.AddSeconds(Segundos)
+        Do Until Condición()
+            If DateTime.Now > Límite Then Throw New TimeoutException("Condición no cumplida.")
+            Application.DoEvents()
+            Thread.Sleep(5)
+        Loop
+    End Sub
+
+    ''' <summary>A key pressed on a form, as its KeyDown handlers see it.</summary>
+    Public Sub Tecla(ByVal F As Control, ByVal K As Keys)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {New KeyEventArgs(K)})
+    End Sub
+End Module
