@@ -1800,6 +1800,7 @@ Module Module1
                 With MatSalas(i)
                     ' Rooms mirror with the map. With Ancho 50, a room from x 0 to 12 becomes
                     ' 37 to 49, and x1 is clamped at 0.
+                    AuxSa(i) = MatSalas(i)
                     AuxSa(i).x1 = Ancho - 1 - .x2
                     If AuxSa(i).x1 < 0 Then AuxSa(i).x1 = 0
                     AuxSa(i).x2 = Ancho - 1 - .x1
@@ -1840,6 +1841,7 @@ Module Module1
                 '1= traslación- sólo Y1 que es el único que cambia
                 'Primero paralelo3 eje del cuadrado
                 With MatSalas(i)
+                    AuxSa(i) = MatSalas(i)
                     AuxSa(i).x1 = .x1
                     AuxSa(i).x2 = .x2
                     AuxSa(i).y1 = Alto - 1 - .y2

@@ -60,7 +60,7 @@ Public Module Ayudante
         End Try
     End Function
 
-    ''' <summary>The next modal dialog (the topmost modal form) is handed to Respuesta; when it returns True the answer is used up.</summary>
+    ''' <summary>The topmost modal form (else the last open form) is handed to Respuesta; when it returns True the answer is used up.</summary>
     Public Sub Responde(ByVal Respuesta As Func(Of Form, Boolean))
         Respuestas.Add(Respuesta)
     End Sub
@@ -85,9 +85,21 @@ Public Module Ayudante
                  End Function)
     End Sub
 
+    ''' <summary>A file dialog answered with a path, or cancelled with Nothing.</summary>
+    Public Sub Elige(ByVal Ruta As String)
+        Responde(Function(F)
+                     Dim Nombre = Controles(F).OfType(Of ComboBox).FirstOrDefault(Function(C) C.GetType() Is GetType(ComboBox) AndAlso C.DropDownStyle = ComboBoxStyle.DropDown)
+                     If Nombre Is Nothing Then Return False
+                     If Ruta IsNot Nothing Then Nombre.Text = Ruta
+                     Controles(F).OfType(Of Button).First(Function(B) B.Text = If(Ruta Is Nothing, "Cancel", "Open") Or (Ruta IsNot Nothing And B.Text = "Save")).PerformClick()
+                     Return True
+                 End Function)
+    End Sub
+
     Private Sub Vigía_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Vigía.Tick
         If Respuestas.Count = 0 Then Exit Sub
-        Dim Modal As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(F) F.Modal And F.Visible)
+        Dim Abiertas = Application.OpenForms.Cast(Of Form).Where(Function(F) F.Visible)
+        Dim Modal As Form = If(Abiertas.LastOrDefault(Function(F) F.Modal), Abiertas.LastOrDefault())
         If Modal Is Nothing Then Exit Sub
         Dim Respuesta = Respuestas(0)
         Respuestas.RemoveAt(0)
