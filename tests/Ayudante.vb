@@ -11,7 +11,8 @@ Imports System.Diagnostics
 Public Module Ayudante
     ''' <summary>What the sound and speech stand-ins printed during the test.</summary>
     Public Salida As New StringWriter
-    Private Respuestas As New List(Of Func(Of Form, Boolean))
+    Private Respuestas As New List(Of Tuple(Of Func(Of Form, Boolean), Boolean))
+    Private EnCurso As New HashSet(Of Object)
     Private WithEvents Vigía As System.Windows.Forms.Timer
     Private EnElHijo As Boolean = False
 
@@ -45,6 +46,10 @@ Public Module Ayudante
     Public Function Main(ByVal Args As String()) As Integer
         Dim Consola = Console.Out
         EnElHijo = True
+        ' Each test starts from a fresh install: no scores, name or saved games yet.
+        File.Delete("Puntuaciones.dat")
+        File.Delete("ElProyecto.ini")
+        If Directory.Exists("PartidasGuardadas") Then Directory.Delete("PartidasGuardadas", True)
         Console.SetOut(Salida)
         Vigía = New System.Windows.Forms.Timer With {.Interval = 30}
         Vigía.Start()
@@ -60,9 +65,12 @@ Public Module Ayudante
         End Try
     End Function
 
-    ''' <summary>The topmost modal form (else the last open form) is handed to Respuesta; when it returns True the answer is used up.</summary>
-    Public Sub Responde(ByVal Respuesta As Func(Of Form, Boolean))
-        Respuestas.Add(Respuesta)
+    ''' <summary>
+    ''' The topmost modal form (else the last open form) is handed to the answers in turn; the first
+    ''' that returns True has dealt with it, and is used up unless it stands for every such form.
+    ''' </summary>
+    Public Sub Responde(ByVal Respuesta As Func(Of Form, Boolean), Optional ByVal Siempre As Boolean = False)
+        Respuestas.Add(Tuple.Create(Respuesta, Siempre))
     End Sub
 
     ''' <summary>A message box answered with a button.</summary>
@@ -96,19 +104,57 @@ Public Module Ayudante
                  End Function)
     End Sub
 
+    ' The answers run outside the timer's tick (Mono fires no tick inside another), so that a
+    ' dialog that an answer opens is answered in its turn.
     Private Sub Vigía_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Vigía.Tick
         If Respuestas.Count = 0 Then Exit Sub
         Dim Abiertas = Application.OpenForms.Cast(Of Form).Where(Function(F) F.Visible)
         Dim Modal As Form = If(Abiertas.LastOrDefault(Function(F) F.Modal), Abiertas.LastOrDefault())
-        If Modal Is Nothing Then Exit Sub
-        Dim Respuesta = Respuestas(0)
-        Respuestas.RemoveAt(0)
-        If Not Respuesta(Modal) Then Respuestas.Insert(0, Respuesta)
+        If Modal Is Nothing OrElse EnCurso.Contains(Modal) Then Exit Sub
+        EnCurso.Add(Modal)
+        Modal.BeginInvoke(New Action(Sub()
+                                         For Each Respuesta In Respuestas.ToList()
+                                             If EnCurso.Contains(Respuesta) Then Continue For
+                                             EnCurso.Add(Respuesta)
+                                             Dim Hecho = Respuesta.Item1(Modal)
+                                             EnCurso.Remove(Respuesta)
+                                             If Hecho And Not Respuesta.Item2 Then Respuestas.Remove(Respuesta)
+                                             If Hecho Then Exit For
+                                         Next
+                                         EnCurso.Remove(Modal)
+                                     End Sub))
     End Sub
 
     Public Function Controles(ByVal C As Control) As IEnumerable(Of Control)
         Return C.Controls.Cast(Of Control).SelectMany(Function(H) {H}.Concat(Controles(H)))
     End Function
+
+    ''' <summary>A new game started from the menu, as the player starts it: the hub, at the rank given.</summary>
+    Public Function Complejo(Optional ByVal Rango As Integer = 1) As El_proyecto.FRMComplejo
+        Formas.FRMMenuIni.Show()
+        Escribe("Pérez")
+        Contesta(DialogResult.Yes)
+        Formas.FRMMenuIni.Button1.PerformClick()
+        Perfil_Rango = Rango
+        Return Formas.FRMComplejo
+    End Function
+
+    ''' <summary>A door of the hub clicked, then (when given) an item of the menu it opens.</summary>
+    Public Sub Puerta(ByVal Número As Integer, Optional ByVal Elemento As Integer = -1)
+        CType(Formas.FRMComplejo.Controls("BT" & Número), Button).PerformClick()
+        If Elemento < 0 Then Exit Sub
+        Dim Menú = Formas.FRMComplejo.CMS
+        GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Menú, {New ToolStripItemClickedEventArgs(Menú.Items(Elemento))})
+    End Sub
+
+    ''' <summary>Every message box from now on closed with this answer.</summary>
+    Public Sub ContestaSiempre(ByVal Botón As DialogResult)
+        Responde(Function(F)
+                     If Not F.GetType().Name.Contains("MessageBox") Then Return False
+                     F.DialogResult = Botón
+                     Return True
+                 End Function, True)
+    End Sub
 
     ''' <summary>Pumps messages until the condition holds.</summary>
     Public Sub Espera(ByVal Condición As Func(Of Boolean), Optional ByVal Segundos As Integer = 20)
