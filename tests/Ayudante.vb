@@ -15,6 +15,7 @@ Public Module Ayudante
     Private EnCurso As New HashSet(Of Object)
     Private WithEvents Vigía As System.Windows.Forms.Timer
     Private EnElHijo As Boolean = False
+    Private Consola As TextWriter
 
     ''' <summary>The program's default form instances (My.Forms of El proyecto).</summary>
     Friend ReadOnly Property Formas As El_proyecto.My.MyProject.MyForms
@@ -44,7 +45,7 @@ Public Module Ayudante
 
     <STAThread>
     Public Function Main(ByVal Args As String()) As Integer
-        Dim Consola = Console.Out
+        Consola = Console.Out
         EnElHijo = True
         ' Each test starts from a fresh install: no scores, name or saved games yet.
         File.Delete("Puntuaciones.dat")
@@ -116,7 +117,14 @@ Public Module Ayudante
                                          For Each Respuesta In Respuestas.ToList()
                                              If EnCurso.Contains(Respuesta) Then Continue For
                                              EnCurso.Add(Respuesta)
-                                             Dim Hecho = Respuesta.Item1(Modal)
+                                             Dim Hecho As Boolean
+                                             Try
+                                                 Hecho = Respuesta.Item1(Modal)
+                                             Catch ex As Exception
+                                                 ' A failure inside a dialog ends the test at once.
+                                                 Consola.WriteLine(ex.ToString() & vbLf & Salida.ToString())
+                                                 Environment.Exit(1)
+                                             End Try
                                              EnCurso.Remove(Respuesta)
                                              If Hecho And Not Respuesta.Item2 Then Respuestas.Remove(Respuesta)
                                              If Hecho Then Exit For
@@ -145,6 +153,24 @@ Public Module Ayudante
         If Elemento < 0 Then Exit Sub
         Dim Menú = Formas.FRMComplejo.CMS
         GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Menú, {New ToolStripItemClickedEventArgs(Menú.Items(Elemento))})
+    End Sub
+
+    ''' <summary>
+    ''' The next mission form played by Juego; then, if it is still open, the player goes back to
+    ''' the cell where it started, on the landing platform, and presses Escape.
+    ''' </summary>
+    Public Sub Misión(ByVal Juego As Action(Of El_proyecto.Form1))
+        Responde(Function(F)
+                     If Not TypeOf F Is El_proyecto.Form1 Then Return False
+                     Dim M = CType(F, El_proyecto.Form1)
+                     Dim X0 = M.X, Y0 = M.Y
+                     Juego(M)
+                     If M.Visible Then
+                         M.X = X0 : M.Y = Y0
+                         Tecla(M, Keys.Escape)
+                     End If
+                     Return True
+                 End Function)
     End Sub
 
     ''' <summary>Every message box from now on closed with this answer.</summary>

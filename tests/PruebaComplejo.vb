@@ -31,6 +31,34 @@ Public Class PruebaComplejo
     End Sub
 
     <Fact>
+    Public Sub Tras_ascender_a_sargento_primero_el_viaje_sale_de_los_alojamientos()
+        If Aparte() Then Exit Sub
+        Dim Hub = Complejo(4)
+        Dificultad = 2
+        Perfil_MisionesPendientes = "04|"
+        ContestaSiempre(DialogResult.OK)
+        Misión(Sub(F)
+                   F.X = XObjetivo : F.Y = YObjetivo
+                   Tecla(F, Keys.Enter)
+               End Sub)
+        Puerta(1, 0)
+        Assert.Equal(5, Perfil_Rango)
+        Assert.Contains("diríjanse a sus alojamientos para poder iniciar el despegue", Dicho())
+        Puerta(3)
+        Assert.Contains("[voz] Esa puerta está cerrada.", Dicho())
+        Puerta(2)
+        Assert.Equal(1, Hub.CMS.Items.Count)
+        Puerta(2, 0)
+        Assert.Contains("[sonido] Sonidos\Despegue.wav", Dicho())
+        Assert.Contains("la base ha llegado a su nueva zona de trabajo, junto a los planetas y las naves de los Xiloae.", Dicho())
+        Salida.GetStringBuilder().Clear()
+        Puerta(3)
+        Assert.Contains("[voz] Mejores puntuaciones:", Dicho())
+        Puerta(2)
+        Assert.Equal(5, Hub.CMS.Items.Count)
+    End Sub
+
+    <Fact>
     Public Sub Recolocar_objetos_los_pasa_entre_inventario_y_almacén()
         If Aparte() Then Exit Sub
         Dim Hub = Complejo()
