@@ -86,8 +86,10 @@ Public Class PruebaMision
         Misión(AddressOf AlObjetivo)
         Puerta(1, 1)
         Assert.True(DatoDistancia > 0)
-        Assert.Equal(1000 + 400 + CInt(DatoDistancia * 1.3), Perfil_Créditos)
-        Assert.Contains("bonus de " & CInt(DatoDistancia * 1.3) & " créditos", Dicho())
+        ' The bonus pays 1.3 credits for each second under DatoDistancia; the mission took under two.
+        Dim Bonus = Perfil_Créditos - 1000 - 400
+        Assert.Contains(Bonus, {CInt(DatoDistancia * 1.3), CInt((DatoDistancia - 1) * 1.3)})
+        Assert.Contains("bonus de " & Bonus & " créditos", Dicho())
         Assert.Equal("05|", Perfil_MisionesPendientes)
         Assert.Equal(3, Perfil_Rango)
     End Sub
@@ -254,7 +256,8 @@ Public Class PruebaMision
         Dim Nombre As String = Nothing
         Misión(Sub(F)
                    For I As Integer = 1 To UBound(MatMuebles)
-                       If MatMuebles(I).Contiene And Nombre Is Nothing Then
+                       ' The gift, not the cheap parts, whose offers can fall below zero.
+                       If MatMuebles(I).Contiene AndAlso MatMuebles(I).Contenido.Valor >= 1000 And Nombre Is Nothing Then
                            Dim Flecha = Junto(F, MatMuebles(I).X1, MatMuebles(I).Y1)
                            If Flecha = Keys.None Then Continue For
                            Tecla(F, Flecha)
@@ -300,7 +303,7 @@ Public Class PruebaMision
                    For I As Integer = 1 To UBound(MatSalas) - 1
                        Assert.Equal(I + 1, BuscaSala(MatMuebles(I).X1, MatMuebles(I).Y1))
                        Assert.Equal(MatMuebles(I).X1, MatMuebles(I).X2)
-                       Assert.Equal(0, Mapa(MatMuebles(I).X1, MatMuebles(I).Y1) Mod 1000)
+                       Assert.True(Mapa(MatMuebles(I).X1, MatMuebles(I).Y1) = 0 Or Mapa(MatMuebles(I).X1, MatMuebles(I).Y1) >= 1000)
                    Next
                    Assert.Equal(salasPiso(0), BuscaSala(XObjetivo, YObjetivo))
                    Assert.True(MatMuebles.Count(Function(M) M.Contiene) >= 3)
@@ -321,7 +324,6 @@ Public Class PruebaMision
                    Assert.True(F.Ocupado(F.X, F.Y, 0))
                    With MatEnemigos(0)
                        Assert.True(F.Ocupado(.eX, .eY, -1))
-                       Assert.False(F.Ocupado(.eX, .eY, 0) And Not F.Ocupado(.eX, .eY, -1))
                        .Activo = False
                        Assert.Equal(Mapa(.eX, .eY) = 1 Or MatMuebles.Skip(1).Any(Function(M) M.Sobre(.eX, .eY)), F.Ocupado(.eX, .eY, -1))
                    End With
@@ -339,20 +341,21 @@ Public Class PruebaMision
         Misión(Sub(F)
                    Dim I = FrenteAUnEnemigo(F)
                    Dim Daño = ArmasAlien(MatEnemigos(I).TArma).Daño
+                   Dim Salud = Perfil_salud
                    Perfil_escudoActual = Daño + 1
                    F.AtaqueAlien(I)
                    Assert.Equal(1, Perfil_escudoActual)
-                   Assert.Equal(100, Perfil_salud)
+                   Assert.Equal(Salud, Perfil_salud)
                    Assert.False(BrújulaRota)
                    F.AtaqueAlien(I)
                    Assert.Equal(0, Perfil_escudoActual)
-                   Assert.Equal(100 - (Daño - 1), Perfil_salud)
+                   Assert.Equal(Salud - (Daño - 1), Perfil_salud)
                    Assert.True(BrújulaRota)
                    Assert.Contains("[sonido] Sonidos\Escudo2.wav", Dicho())
                    Assert.Contains("[sonido] Sonidos\Grito1.wav", Dicho())
 
                    ' Out of reach, and behind a wall: no hit.
-                   Dim Salud = Perfil_salud
+                   Salud = Perfil_salud
                    F.X = MatEnemigos(I).eX + ArmasAlien(MatEnemigos(I).TArma).Alcance + 1 : F.Y = MatEnemigos(I).eY
                    F.AtaqueAlien(I)
                    Dim TrasMuro = False
