@@ -63,8 +63,9 @@ Public Class Form1
     Private Sub Form1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Select Case e.KeyCode
             Case Keys.Left, Keys.Right, Keys.Up, Keys.Down
-                DX = Choose(1 + Array.IndexOf({Keys.Left, Keys.Right, Keys.Up, Keys.Down}, e.KeyCode), -1, 1, 0, 0)
-                DY = Choose(1 + Array.IndexOf({Keys.Left, Keys.Right, Keys.Up, Keys.Down}, e.KeyCode), 0, 0, -1, 1)
+                Dim Flecha As Integer = 1 + Array.IndexOf({Keys.Left, Keys.Right, Keys.Up, Keys.Down}, e.KeyCode)
+                DX = Choose(Flecha, -1, 1, 0, 0)
+                DY = Choose(Flecha, 0, 0, -1, 1)
                 Avanza()
                 If EnemigoEnLínea() >= 0 Then Engi.Play2D("Sonidos\MiraLocked.wav", False, False)
             Case Keys.Space

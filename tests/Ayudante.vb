@@ -74,13 +74,13 @@ Public Module Ayudante
         Respuestas.Add(Tuple.Create(Respuesta, Siempre))
     End Sub
 
-    ''' <summary>A message box answered with a button.</summary>
-    Public Sub Contesta(ByVal Botón As DialogResult)
+    ''' <summary>A message box answered with a button (every one from now on, with Siempre).</summary>
+    Public Sub Contesta(ByVal Botón As DialogResult, Optional ByVal Siempre As Boolean = False)
         Responde(Function(F)
                      If Not F.GetType().Name.Contains("MessageBox") Then Return False
                      F.DialogResult = Botón
                      Return True
-                 End Function)
+                 End Function, Siempre)
     End Sub
 
     ''' <summary>An input box answered with a text.</summary>
@@ -175,11 +175,7 @@ Public Module Ayudante
 
     ''' <summary>Every message box from now on closed with this answer.</summary>
     Public Sub ContestaSiempre(ByVal Botón As DialogResult)
-        Responde(Function(F)
-                     If Not F.GetType().Name.Contains("MessageBox") Then Return False
-                     F.DialogResult = Botón
-                     Return True
-                 End Function, True)
+        Contesta(Botón, True)
     End Sub
 
     ''' <summary>Pumps messages until the condition holds.</summary>
