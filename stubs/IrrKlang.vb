@@ -32,6 +32,7 @@ Namespace IrrKlang
             End If
             Console.WriteLine("[sonido] " & SoundFileName & IIf(PlayLooped, " (en bucle)", ""))
             Dim Sonido As New ISound(SoundFileName, Duración(Ruta), PlayLooped, StartPaused)
+            Sonidos.RemoveAll(Function(S) S.Finished)
             Sonidos.Add(Sonido)
             Return Sonido
         End Function
