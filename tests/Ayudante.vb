@@ -11,6 +11,11 @@ Imports System.Diagnostics
 Public Module Ayudante
     ''' <summary>What the sound and speech stand-ins printed during the test.</summary>
     Public Salida As New StringWriter
+
+    ''' <summary>All that Salida holds so far.</summary>
+    Public Function Dicho() As String
+        Return Salida.ToString()
+    End Function
     Private Respuestas As New List(Of Tuple(Of Func(Of Form, Boolean), Boolean))
     Private EnCurso As New HashSet(Of Object)
     Private WithEvents Vigía As System.Windows.Forms.Timer

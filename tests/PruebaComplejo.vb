@@ -1,9 +1,5 @@
 ' The hub (FRMComplejo): its doors and the menus of the quarters, the salvage yard and the options.
 Public Class PruebaComplejo
-    Private Shared Function Dicho() As String
-        Return Salida.ToString()
-    End Function
-
     <Fact>
     Public Sub Los_alojamientos_muestran_puntuación_historial_objetos_y_estado()
         If Aparte() Then Exit Sub

@@ -1,9 +1,5 @@
 ' A mission: started from the hub's list, played in Form1, closed by the report.
 Public Class PruebaMision
-    Private Shared Function Dicho() As String
-        Return Salida.ToString()
-    End Function
-
     Private Shared ReadOnly Flechas As Keys() = {Keys.Left, Keys.Right, Keys.Up, Keys.Down}
     Private Shared ReadOnly DX As Integer() = {-1, 1, 0, 0}
     Private Shared ReadOnly DY As Integer() = {0, 0, -1, 1}
