@@ -913,6 +913,7 @@ Public Class FRMComplejo
         TiempoInicio = Now
         Form1.ShowDialog()
         My.Forms.Form1 = Nothing
+        BazarAbierto = True 'El desguace abre de nuevo a la vuelta de cada misión.
         TiempoFin = Now
         TiempoTotal = TiempoFin - TiempoInicio
 

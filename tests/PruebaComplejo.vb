@@ -118,6 +118,12 @@ Public Class PruebaComplejo
         Salida.GetStringBuilder().Clear()
         Puerta(5)
         Assert.Equal(0, Hub.CMS.Items.Count)
+        ' It opens again after the next mission.
+        Misión(Sub(F)
+               End Sub)
+        Puerta(1, 0)
+        Puerta(5)
+        Assert.Equal(1, Hub.CMS.Items.Count)
     End Sub
 
     <Fact>
