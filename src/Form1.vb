@@ -108,17 +108,16 @@ Public Class Form1
     Private Sub Avanza()
         Dim NX As Integer = X + DX, NY As Integer = Y + DY
         Dim Sala As Integer
-        For k As Integer = 0 To UBound(CoorAscensores, 2)
-            If CoorAscensores(0, k) > 0 Then
-                If NX = CoorAscensores(0, k) And NY = CoorAscensores(1, k) Then
-                    X = CoorAscensores(2, k) : Y = CoorAscensores(3, k)
-                    Leer("El ascensor le lleva a la planta " & k + 1 & ".", True)
-                    Exit Sub
-                ElseIf NX = CoorAscensores(2, k) And NY = CoorAscensores(3, k) Then
-                    X = CoorAscensores(0, k) : Y = CoorAscensores(1, k)
-                    Leer("El ascensor le lleva a la planta " & k & ".", True)
-                    Exit Sub
-                End If
+        'La pareja k une las plantas k y k + 1.
+        For k As Integer = 0 To UBound(NavePisos) - 1
+            If NX = CoorAscensores(0, k) And NY = CoorAscensores(1, k) Then
+                X = CoorAscensores(2, k) : Y = CoorAscensores(3, k)
+                Leer("El ascensor le lleva a la planta " & k + 1 & ".", True)
+                Exit Sub
+            ElseIf NX = CoorAscensores(2, k) And NY = CoorAscensores(3, k) Then
+                X = CoorAscensores(0, k) : Y = CoorAscensores(1, k)
+                Leer("El ascensor le lleva a la planta " & k & ".", True)
+                Exit Sub
             End If
         Next
         If Ocupado(NX, NY, -1) Then Exit Sub

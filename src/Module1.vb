@@ -2114,8 +2114,8 @@ Module Module1
         'Elegir la primera sala activa y agregar un miembro, guardar en mat muebles
 
         If SaAct < 0 Or salaNew < 0 Then
-            ' When either side has no preferred room, room numbers are drawn at random but no
-            ' pad is placed. CoorAscensores then keeps its previous values for that pair.
+            ' When either side has no preferred room, a room of that floor is drawn at random;
+            ' the pads then go into the chosen rooms either way.
             If SaAct < 0 Then
                 ' A random room 1..salasPiso(0) - 1 of floor 0.
                 SaAct = 1 + Int(Rnd() * (salasPiso(0) - 1))
@@ -2123,7 +2123,7 @@ Module Module1
             If salaNew < 0 Then
                 salaNew = salasPiso(0) + 1 + Int(Rnd() * (salasPiso(1) - salasPiso(0) - 1))
             End If
-        Else
+        End If
             'sala 1
             XAr = MatSalas(SaAct).x1
             ' Skips one cell past the left wall unless the room touches x 0, and one cell past
@@ -2173,7 +2173,6 @@ Module Module1
                 CoorAscensores(2, 0) = .X1
                 CoorAscensores(3, 0) = .Y1
             End With
-        End If
 
 
         SaAct = -1
@@ -2213,7 +2212,7 @@ Module Module1
             If salaNew < 0 Then
                 salaNew = salasPiso(1) + 1 + Int(Rnd() * (salasPiso(2) - salasPiso(1) - 1))
             End If
-        Else
+        End If
             'sala 1
             XAr = MatSalas(SaAct).x1
             If XAr > 0 Then XAr += 1
@@ -2259,7 +2258,6 @@ Module Module1
                 CoorAscensores(2, 1) = .X1
                 CoorAscensores(3, 1) = .Y1
             End With
-        End If
 
 
     End Sub

@@ -177,25 +177,28 @@ Public Class PruebaMision
     <Fact>
     Public Sub Un_ascensor_lleva_a_la_otra_planta()
         If Aparte() Then Exit Sub
-        Dim Hub = Complejo(6)
+        Dim Hub = Complejo(11)
         Perfil_Créditos = 100000
         ContestaSiempre(DialogResult.OK)
-        Dim Probado As Boolean = False
-        For Intento As Integer = 1 To 6
-            If Probado Then Exit For
-            Misión(Sub(F)
-                       Assert.Equal(1, UBound(NavePisos))
-                       If CoorAscensores(0, 0) <= 0 Then Exit Sub
-                       Dim Flecha = Junto(F, CoorAscensores(0, 0), CoorAscensores(1, 0))
-                       Tecla(F, Flecha)
-                       Assert.Equal(New Drawing.Point(CoorAscensores(2, 0), CoorAscensores(3, 0)), New Drawing.Point(F.X, F.Y))
-                       Assert.True(BuscaSala(F.X, F.Y) > salasPiso(0))
-                       Probado = True
-                   End Sub)
-            Puerta(1, 0)
-        Next
-        Assert.True(Probado)
-        Assert.Contains("[voz] El ascensor le lleva a la planta 1.", Dicho())
+        ' A lift pair from each floor to the next: on the ship as built, then placed again with no
+        ' room of the types ConectaPlantas prefers, when it draws the rooms.
+        Misión(Sub(F)
+                   Assert.Equal(2, UBound(NavePisos))
+                   For Vez As Integer = 1 To 2
+                       For K As Integer = 0 To 1
+                           Tecla(F, Junto(F, CoorAscensores(0, K), CoorAscensores(1, K)))
+                           Assert.Equal(New Drawing.Point(CoorAscensores(2, K), CoorAscensores(3, K)), New Drawing.Point(F.X, F.Y))
+                           Assert.InRange(BuscaSala(F.X, F.Y), salasPiso(K) + 1, salasPiso(K + 1))
+                           Assert.Contains("[voz] El ascensor le lleva a la planta " & K + 1 & ".", Dicho())
+                       Next
+                       For S As Integer = 1 To UBound(MatSalas)
+                           MatSalas(S).Tipo = 3
+                       Next
+                       ReDim CoorAscensores(3, 2)
+                       ConectaPlantas()
+                   Next
+               End Sub)
+        Puerta(1, 0)
     End Sub
 
     <Fact>
