@@ -120,6 +120,13 @@ Public Class Form1
                 Exit Sub
             End If
         Next
+        'Un mueble dice su nombre al topar con él; un muro calla.
+        For i As Integer = 1 To UBound(MatMuebles)
+            If MatMuebles(i).Sobre(NX, NY) Then
+                Leer(MatMuebles(i).Nombre, True)
+                Exit Sub
+            End If
+        Next
         If Ocupado(NX, NY, -1) Then Exit Sub
         X = NX : Y = NY
         If Mapa(X, Y) = 2 Then Engi.Play2D("Sonidos\Puerta.wav", False, False)

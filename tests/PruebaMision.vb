@@ -141,7 +141,8 @@ Public Class PruebaMision
         ContestaSiempre(DialogResult.OK)
         Dim Entrada As Integer = -1
         Misión(Sub(F)
-                   ' A wall stops the player.
+                   ' A wall stops the player, in silence.
+                   Salida.GetStringBuilder().Clear()
                    For D As Integer = 0 To 3
                        Dim Fila = Enumerable.Range(1, UBound(Mapa, 2) - 1)
                        Dim Celdas = From PX In Enumerable.Range(1, UBound(Mapa, 1) - 1) From PY In Fila
@@ -151,6 +152,17 @@ Public Class PruebaMision
                        Tecla(F, Flechas(D))
                        Assert.Equal(Celda, New Drawing.Point(F.X, F.Y))
                    Next
+                   Assert.DoesNotContain("[voz]", Dicho())
+                   ' A piece of furniture stops the player and says its name.
+                   Dim Flecha As Keys
+                   Dim Mueble = MatMuebles.Skip(1).First(Function(M)
+                                                             Flecha = Junto(F, M.X1, M.Y1)
+                                                             Return Flecha <> Keys.None
+                                                         End Function)
+                   Dim Antes = New Drawing.Point(F.X, F.Y)
+                   Tecla(F, Flecha)
+                   Assert.Equal(Antes, New Drawing.Point(F.X, F.Y))
+                   Assert.Contains("[voz] " & Mueble.Nombre & vbLf, Dicho())
                    ' Through a door into another room.
                    For PX As Integer = 1 To UBound(Mapa, 1) - 1
                        For PY As Integer = 1 To UBound(Mapa, 2) - 1
