@@ -897,8 +897,8 @@ Public Class FRMComplejo
         CreaArmasAlien()
         CreaEnemigos()
         CreaMuebles()
-        ConectaPlantas()
         CreaRegalos()
+        ConectaPlantas() 'Tras los regalos, para que ninguno quede en una plataforma del ascensor.
         AñadeAraknos(Perfil_Rango \ 3)
         ColocaObjetivo()
         TipoObjetivo = Código

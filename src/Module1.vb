@@ -1863,6 +1863,9 @@ Module Module1
                 If MatSalas(i).x1 < 0 Then MsgBox("Error en " & i)
             Next
         End If
+        ' Los giros leen sólo hasta Ancho - 1 y Alto - 1: se cierran de nuevo el muro derecho y el inferior.
+        Pared(Ancho, 0, Ancho, Alto)
+        Pared(0, Alto, Ancho, Alto)
 
     End Sub
 
@@ -2461,7 +2464,7 @@ Module Module1
     Sub ColocaObjetivo()
         Dim Planta As Integer = 0
         Do While Planta < UBound(NavePisos)
-            If CoorAscensores(0, Planta) <= 0 Then Exit Do
+            If CoorAscensores(0, Planta) < 0 Then Exit Do
             Planta += 1
         Loop
         CeldaLibre(salasPiso(Planta), XObjetivo, YObjetivo)

@@ -193,24 +193,31 @@ Public Class PruebaMision
         Perfil_Créditos = 100000
         ContestaSiempre(DialogResult.OK)
         ' A lift pair from each floor to the next: on the ship as built, then placed again with no
-        ' room of the types ConectaPlantas prefers, when it draws the rooms.
-        Misión(Sub(F)
-                   Assert.Equal(2, UBound(NavePisos))
-                   For Vez As Integer = 1 To 2
-                       For K As Integer = 0 To 1
-                           Tecla(F, Junto(F, CoorAscensores(0, K), CoorAscensores(1, K)))
-                           Assert.Equal(New Drawing.Point(CoorAscensores(2, K), CoorAscensores(3, K)), New Drawing.Point(F.X, F.Y))
-                           Assert.InRange(BuscaSala(F.X, F.Y), salasPiso(K) + 1, salasPiso(K + 1))
-                           Assert.Contains("[voz] El ascensor le lleva a la planta " & K + 1 & ".", Dicho())
+        ' room of the types ConectaPlantas prefers, when it draws the rooms. On every ship the right
+        ' and bottom border are wall, the objective is on the deepest floor and no pad hides anything.
+        For Nave As Integer = 1 To 20
+            Misión(Sub(F)
+                       Assert.Equal(2, UBound(NavePisos))
+                       For A As Integer = 0 To UBound(Mapa, 2) : Assert.Equal(1, Mapa(UBound(Mapa, 1), A)) : Next
+                       For A As Integer = 0 To UBound(Mapa, 1) : Assert.Equal(1, Mapa(A, UBound(Mapa, 2))) : Next
+                       Assert.InRange(BuscaSala(XObjetivo, YObjetivo), salasPiso(1) + 1, salasPiso(2))
+                       Assert.DoesNotContain(MatMuebles, Function(M) M.Contiene And M.Nombre = "Un ancho cilindro de luz")
+                       For Vez As Integer = 1 To 2
+                           For K As Integer = 0 To 1
+                               Tecla(F, Junto(F, CoorAscensores(0, K), CoorAscensores(1, K)))
+                               Assert.Equal(New Drawing.Point(CoorAscensores(2, K), CoorAscensores(3, K)), New Drawing.Point(F.X, F.Y))
+                               Assert.InRange(BuscaSala(F.X, F.Y), salasPiso(K) + 1, salasPiso(K + 1))
+                               Assert.Contains("[voz] El ascensor le lleva a la planta " & K + 1 & ".", Dicho())
+                           Next
+                           For S As Integer = 1 To UBound(MatSalas)
+                               MatSalas(S).Tipo = 3
+                           Next
+                           ReDim CoorAscensores(3, 2)
+                           ConectaPlantas()
                        Next
-                       For S As Integer = 1 To UBound(MatSalas)
-                           MatSalas(S).Tipo = 3
-                       Next
-                       ReDim CoorAscensores(3, 2)
-                       ConectaPlantas()
-                   Next
-               End Sub)
-        Puerta(1, 0)
+                   End Sub)
+            Puerta(1, 0)
+        Next
     End Sub
 
     <Fact>
