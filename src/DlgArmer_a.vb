@@ -92,6 +92,7 @@ Public Class DlgArmería
         Next I
         Call GeneraReparadores()
         For I = 0 To 8
+            If Repara_precios(I) = 0 Then Exit For 'Sin ampliación para este escudo (200 o un máximo no listado)'
             List1.Items.Add(Repara_nombres(I) & " por " & Repara_precios(I) & " créditos")
             Mostrador.Add(I + 30)
         Next I

@@ -353,8 +353,8 @@ Public Class FRMComplejo
                     Respuesta = InputBox(DatoAUsar)
 
                     ' Val gives 0 for an empty or cancelled InputBox and for non-numeric text, so
-                    ' those cases all cancel.
-                    If Val(Respuesta) = 0 Then
+                    ' those cases all cancel, as does a negative amount.
+                    If Val(Respuesta) <= 0 Then
                         Leer("Cancelado", False)
                         Exit Sub
                     End If
@@ -549,11 +549,11 @@ Public Class FRMComplejo
                 Auxiliar = 1 + Int(Rnd() * 5)
                 Texto &= Choose(Auxiliar, "ha llevado a cabo su misión de manera muy satisfactoria.", "ha cumplido plenamente los objetivos de su misión.", "Ha demostrado ser realmente efectivo cuando entra en acción.", "Su actuación de hoy ha sido realmente brillante.", "Una ejecución de las órdenes que raya en la perfección. siga así.")
                 'Dependiendo del tiempo empleado en llegar al objetivo, se da un plus de créditos.
-                If TiempoTotal.Seconds < DatoDistancia Then
+                If TiempoTotal.TotalSeconds < DatoDistancia Then
                     ' Perfil_Rango / 10 is floating division. Example: DatoDistancia 60, 20 s,
                     ' rank 3 gives 40 * 1.3 = 52 credits. Points get a tenth of that, rounded when
                     ' assigned.
-                    Auxiliar = (DatoDistancia - TiempoTotal.Seconds) * (1 + Perfil_Rango / 10)
+                    Auxiliar = (DatoDistancia - TiempoTotal.TotalSeconds) * (1 + Perfil_Rango / 10)
                     Texto &= " Por su eficiencia en llevar a cabo esta misión en concreto va a recibir además un bonus de " & Auxiliar & " créditos. Enhorabuena."
                     Perfil_Créditos += Auxiliar : Perfil_Puntos += Auxiliar / 10
                 End If
@@ -742,7 +742,7 @@ Public Class FRMComplejo
                         Perfil_MisionesPendientes &= Cadena & "|"
                     Next
                     Texto = "Al firmar su nombramiento como mayor de ""el proyecto"", señor " & Perfil_Nombre & ", no he podido dejar de recordar sus anteriores ascensos y el gran trabajo que ha realizado desde que entró a mis órdenes. Enhorabuena y siga así."
-                    Perfil_RazaEnemActual = 2
+                    Perfil_RazaEnemActual = 3
                     BloqueoViaje = True
                 Case 11 'Teniente coronel: 11000 puntos.
                     Perfil_MisionesPendientes = "13|"

@@ -56,10 +56,10 @@ Public Class FRMMenuIni
         Dim Ctl As Control
 
         'Espaciado vertical
-        L = CInt((Me.Height - Button1.Height * 6) / 7)
+        L = CInt((Me.ClientSize.Height - Button1.Height * 7) / 8)
 
-        ' Gap is (form height - 6 button heights) / 7, capped at one button height. E.g. height
-        ' 400 and buttons 33 give (400 - 198) / 7 = 28.9, so 29.
+        ' Gap is (client height - 7 button heights) / 8, capped at one button height. E.g. height
+        ' 365 and buttons 33 give (365 - 231) / 8 = 16.75, so 17.
         If L > Button1.Height Then L = Button1.Height
 
         'Posición del primer botón
@@ -387,6 +387,7 @@ Public Class FRMMenuIni
         For I As Integer = 1 To 5
             Me.Controls.Item("Button" & I).Enabled = True
         Next
+        Sonando = False
 
     End Sub
 

@@ -307,7 +307,7 @@ Module Module1
                     For X As Integer = Me.eX To 0 Step -1
                         If X = Form1.X And Me.eY = Form1.Y Then
                             Me.Apuntando = True
-                            Exit Sub
+                            Exit For
                         End If
                     Next
                 Case 2
@@ -315,7 +315,7 @@ Module Module1
                     For X As Integer = Me.eX To Form1.Ancho
                         If X = Form1.X And Me.eY = Form1.Y Then
                             Me.Apuntando = True
-                            Exit Sub
+                            Exit For
                         End If
                     Next
                 Case 1
@@ -323,7 +323,7 @@ Module Module1
                     For Y As Integer = Me.eY To Form1.Alto
                         If Me.eX = Form1.X And Y = Form1.Y Then
                             Me.Apuntando = True
-                            Exit Sub
+                            Exit For
                         End If
                     Next
                 Case 3
@@ -331,7 +331,7 @@ Module Module1
                     For Y As Integer = Me.eY To 0 Step -1
                         If Me.eX = Form1.X And Y = Form1.Y Then
                             Me.Apuntando = True
-                            Exit Sub
+                            Exit For
                         End If
                     Next
             End Select
@@ -1207,10 +1207,10 @@ Module Module1
                     .Vida = 10
             End Select
 
-            If Razaenemigos = 3 And .Nombre = "científico droide" Then .Nombre = "Sabio zorn"
-            If Razaenemigos = 3 And .Nombre = "técnico droide" Then .Nombre = "Especialista zorn"
-            If Razaenemigos = 3 And .Nombre = "Guardia droide" Then .Nombre = "Cazarrecompensas zorn"
-            If Razaenemigos = 3 And .Nombre = "teniente droide" Then .Nombre = "Lord zorn"
+            If Razaenemigos = 3 And .Nombre = "científico Zorn" Then .Nombre = "Sabio zorn"
+            If Razaenemigos = 3 And .Nombre = "técnico Zorn" Then .Nombre = "Especialista zorn"
+            If Razaenemigos = 3 And .Nombre = "Guardia Zorn" Then .Nombre = "Cazarrecompensas zorn"
+            If Razaenemigos = 3 And .Nombre = "teniente Zorn" Then .Nombre = "Lord zorn"
 
             ' Shifts armed enemies into their race's block of ArmasAlien: 1..4 for race 1,
             ' 5..8 for race 2 and 9..12 for race 3. A value of 0 stays unarmed.
@@ -2094,7 +2094,7 @@ Module Module1
         If UBound(NavePisos) = 0 Then Exit Sub
         '------------
 
-        For i As Integer = 0 To UBound(TiposD) - 1
+        For i As Integer = 0 To UBound(TiposD)
             For j As Integer = salasPiso(0) To 1 Step -1
                 If TiposD(i) = MatSalas(j).Tipo Then
                     SaAct = j
@@ -2186,7 +2186,7 @@ Module Module1
         If UBound(NavePisos) < 2 Then Exit Sub
         '------------
 
-        For i As Integer = 0 To UBound(TiposD) - 1
+        For i As Integer = 0 To UBound(TiposD)
             For j As Integer = salasPiso(1) To salasPiso(0) + 1 Step -1
                 If TiposD(i) = MatSalas(j).Tipo Then
                     SaAct = j
@@ -2556,6 +2556,7 @@ Module Module1
         ' Any enemy index can be drawn, slot 0 included.
         Otro = Int(Rnd() * MatEnemigos.Length)
 
+        NuevoObjeto.masculino = True
         Select Case Perfil_Rango
             Case Is < 5
                 NuevoObjeto.Nombre = Regalo1(PrimerRegal)

@@ -52,6 +52,20 @@ Public Class PruebaComplejo
         Assert.Contains("[voz] Mejores puntuaciones:", Dicho())
         Puerta(2)
         Assert.Equal(5, Hub.CMS.Items.Count)
+
+        ' Rank 10 travels on to the Zorne, whose guards are bounty hunters.
+        Perfil_Rango = 9
+        Perfil_MisionesPendientes = "04|"
+        Misión(Sub(F)
+                   F.X = XObjetivo : F.Y = YObjetivo
+                   Tecla(F, Keys.Enter)
+               End Sub)
+        Puerta(1, 0)
+        Assert.Equal(10, Perfil_Rango)
+        Puerta(2, 0)
+        Assert.Contains("naves de los Zorne.", Dicho())
+        Misión(Sub(F) Assert.DoesNotContain(MatEnemigos, Function(E) E.Nombre.StartsWith("Guardia")))
+        Puerta(1, 0)
     End Sub
 
     <Fact>
@@ -259,7 +273,9 @@ Public Class PruebaComplejo
         If Aparte() Then Exit Sub
         Dim Hub = Complejo()
         Perfil_Créditos = 5000
+        Perfil_EscudoMax = 200
         Dim A = Armería()
+        Assert.DoesNotContain(A.List1.Items.Cast(Of String), Function(S) S.StartsWith("Ampliación"))
         Compra(A, "Bolter")
         A.OK_Button.PerformClick()
         Assert.Contains("[voz] No tiene suficientes créditos", Dicho())

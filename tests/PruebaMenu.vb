@@ -13,6 +13,7 @@ Public Class PruebaMenu
     Public Sub El_primer_arranque_escribe_las_puntuaciones_y_pone_la_introducción_una_vez()
         If Aparte() Then Exit Sub
         File.Delete(Path.Combine(Carpeta, "Puntuaciones.dat"))
+        Formas.FRMMenuIni.WindowState = FormWindowState.Normal
         Dim M = Menú()
         Espera(Function() Salida.ToString().Contains("intro03.mp3") And M.Button1.Enabled)
         Assert.True(File.Exists(Path.Combine(Carpeta, "Puntuaciones.dat")))
@@ -20,6 +21,7 @@ Public Class PruebaMenu
         Dim Centros = M.Controls.Cast(Of Control).Select(Function(C) C.Left * 2 + C.Width)
         Assert.InRange(Centros.Max() - Centros.Min(), 0, 2)
         Assert.True(M.Button1.Top < M.Button2.Top And M.Button6.Top < M.Button7.Top)
+        Assert.True(M.Button7.Bottom <= M.ClientSize.Height, "Salir queda fuera de la ventana.")
         M.Close()
 
         ' The second start reads the file back and skips the introduction.

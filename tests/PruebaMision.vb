@@ -88,6 +88,16 @@ Public Class PruebaMision
         Assert.Contains("bonus de " & Bonus & " créditos", Dicho())
         Assert.Equal("05|", Perfil_MisionesPendientes)
         Assert.Equal(3, Perfil_Rango)
+
+        ' A mission of an hour and a second or two earns no bonus.
+        Salida.GetStringBuilder().Clear()
+        Misión(Sub(F)
+                   GetType(El_proyecto.FRMComplejo).GetField("TiempoInicio", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Hub, Now.AddHours(-1))
+                   AlObjetivo(F)
+               End Sub)
+        Puerta(1, 0)
+        Assert.Contains("Resultado: Misión Completada.", Dicho())
+        Assert.DoesNotContain("bonus", Dicho())
     End Sub
 
     <Fact>
@@ -358,6 +368,14 @@ Public Class PruebaMision
         ContestaSiempre(DialogResult.OK)
         Misión(Sub(F)
                    Dim I = FrenteAUnEnemigo(F)
+                   ' On the tick it first sees the player, the enemy waits half its delay.
+                   With MatEnemigos(I)
+                       .Apuntando = False : .ContaRetardo = .Retardo - 1
+                       .DirMira = If(F.X < .eX, 0, If(F.X > .eX, 2, If(F.Y > .eY, 1, 3)))
+                       .Acción()
+                       Assert.True(.Apuntando)
+                       Assert.Equal(.Retardo \ 2, .ContaRetardo)
+                   End With
                    Dim Daño = ArmasAlien(MatEnemigos(I).TArma).Daño
                    Dim Salud = Perfil_salud
                    Perfil_escudoActual = Daño + 1
