@@ -549,11 +549,11 @@ Public Class FRMComplejo
                 Auxiliar = 1 + Int(Rnd() * 5)
                 Texto &= Choose(Auxiliar, "ha llevado a cabo su misión de manera muy satisfactoria.", "ha cumplido plenamente los objetivos de su misión.", "Ha demostrado ser realmente efectivo cuando entra en acción.", "Su actuación de hoy ha sido realmente brillante.", "Una ejecución de las órdenes que raya en la perfección. siga así.")
                 'Dependiendo del tiempo empleado en llegar al objetivo, se da un plus de créditos.
-                If TiempoTotal.TotalSeconds < DatoDistancia Then
+                If Int(TiempoTotal.TotalSeconds) < DatoDistancia Then
                     ' Perfil_Rango / 10 is floating division. Example: DatoDistancia 60, 20 s,
                     ' rank 3 gives 40 * 1.3 = 52 credits. Points get a tenth of that, rounded when
                     ' assigned.
-                    Auxiliar = (DatoDistancia - TiempoTotal.TotalSeconds) * (1 + Perfil_Rango / 10)
+                    Auxiliar = (DatoDistancia - Int(TiempoTotal.TotalSeconds)) * (1 + Perfil_Rango / 10)
                     Texto &= " Por su eficiencia en llevar a cabo esta misión en concreto va a recibir además un bonus de " & Auxiliar & " créditos. Enhorabuena."
                     Perfil_Créditos += Auxiliar : Perfil_Puntos += Auxiliar / 10
                 End If

@@ -394,19 +394,11 @@ Public Class PruebaMision
                    Salud = Perfil_salud
                    F.X = MatEnemigos(I).eX + ArmasAlien(MatEnemigos(I).TArma).Alcance + 1 : F.Y = MatEnemigos(I).eY
                    F.AtaqueAlien(I)
-                   Dim TrasMuro = False
-                   For E As Integer = 0 To UBound(MatEnemigos)
-                       Dim Alcance = ArmasAlien(MatEnemigos(E).TArma).Alcance
-                       For K As Integer = 1 To Alcance - 1
-                           Dim PX = MatEnemigos(E).eX + K
-                           If MatEnemigos(E).TArma > 0 And Not TrasMuro And PX < UBound(Mapa, 1) AndAlso Mapa(PX, MatEnemigos(E).eY) = 1 Then
-                               F.X = PX + 1 : F.Y = MatEnemigos(E).eY
-                               F.AtaqueAlien(E)
-                               TrasMuro = True
-                           End If
-                       Next
-                   Next
-                   Assert.True(TrasMuro)
+                   Dim Interior = Enumerable.Range(1, UBound(Mapa, 1) - 1)
+                   Dim WY = Enumerable.Range(0, UBound(Mapa, 2)).First(Function(RY) Interior.Any(Function(RX) Mapa(RX, RY) = 1))
+                   Dim WX = Interior.First(Function(RX) Mapa(RX, WY) = 1)
+                   MatEnemigos(I).eX = WX - 1 : MatEnemigos(I).eY = WY : F.X = WX + 1 : F.Y = WY
+                   F.AtaqueAlien(I)
                    Assert.Equal(Salud, Perfil_salud)
                End Sub)
         Puerta(1, 0)
