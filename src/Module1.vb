@@ -2650,9 +2650,9 @@ Module Module1
             End While
             If Sal <= 2 Then
                 Do
-                    ' With 20 rooms this draws 10..19. / yields a Double, which is rounded on
-                    ' assignment.
-                    Sal = UBound(MatSalas) / 2 + Int(Rnd() * (UBound(MatSalas) / 2))
+                    ' With 20 rooms this draws 10..19, and with 23 it draws 11..22. The first half
+                    ' is whole (\), so an odd count is not rounded to even rooms only.
+                    Sal = UBound(MatSalas) \ 2 + Int(Rnd() * (UBound(MatSalas) / 2))
                 Loop While MatSalas(Sal).Tipo = 3
             End If
             With MatSalas(Sal)

@@ -431,5 +431,14 @@ Public Class PruebaMision
                    Assert.Equal(Lejos + 1, Math.Abs(MatEnemigos(I).eX - F.X) + Math.Abs(MatEnemigos(I).eY - F.Y))
                End Sub)
         Puerta(1, 0)
+
+        ' With no room over 55 cells, the araknobot goes to the one room of the upper half that is not an office.
+        ReDim MatSalas(5)
+        For K As Integer = 1 To 5
+            MatSalas(K).x2 = 5 : MatSalas(K).y2 = 5 : MatSalas(K).Tipo = 3
+        Next
+        MatSalas(3).Tipo = 4
+        AñadeAraknos(1)
+        Assert.Equal(3, MatEnemigos(UBound(MatEnemigos)).NumSalaContiene)
     End Sub
 End Class
