@@ -178,6 +178,12 @@ Public Module Ayudante
                  End Function)
     End Sub
 
+    ''' <summary>A mission played by going straight to the objective and taking it.</summary>
+    Public Sub AlObjetivo(ByVal F As El_proyecto.Form1)
+        F.X = XObjetivo : F.Y = YObjetivo
+        Tecla(F, Keys.Enter)
+    End Sub
+
     ''' <summary>Every message box from now on closed with this answer.</summary>
     Public Sub ContestaSiempre(ByVal Botón As DialogResult)
         Contesta(Botón, True)

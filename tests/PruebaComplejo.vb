@@ -33,10 +33,7 @@ Public Class PruebaComplejo
         Dificultad = 2
         Perfil_MisionesPendientes = "04|"
         ContestaSiempre(DialogResult.OK)
-        Misión(Sub(F)
-                   F.X = XObjetivo : F.Y = YObjetivo
-                   Tecla(F, Keys.Enter)
-               End Sub)
+        Misión(AddressOf AlObjetivo)
         Puerta(1, 0)
         Assert.Equal(5, Perfil_Rango)
         Assert.Contains("diríjanse a sus alojamientos para poder iniciar el despegue", Dicho())
@@ -56,10 +53,7 @@ Public Class PruebaComplejo
         ' Rank 10 travels on to the Zorne, whose guards are bounty hunters.
         Perfil_Rango = 9
         Perfil_MisionesPendientes = "04|"
-        Misión(Sub(F)
-                   F.X = XObjetivo : F.Y = YObjetivo
-                   Tecla(F, Keys.Enter)
-               End Sub)
+        Misión(AddressOf AlObjetivo)
         Puerta(1, 0)
         Assert.Equal(10, Perfil_Rango)
         Puerta(2, 0)

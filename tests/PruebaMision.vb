@@ -29,11 +29,6 @@ Public Class PruebaMision
         Throw New Exception("Ningún enemigo tiene una celda libre al lado.")
     End Function
 
-    Private Shared Sub AlObjetivo(ByVal F As El_proyecto.Form1)
-        F.X = XObjetivo : F.Y = YObjetivo
-        Tecla(F, Keys.Enter)
-    End Sub
-
     <Fact>
     Public Sub La_prueba_de_acceso_cumplida_asciende_a_soldado()
         If Aparte() Then Exit Sub
