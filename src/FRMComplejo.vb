@@ -813,7 +813,7 @@ Public Class FRMComplejo
                     Texto = "En una ceremonia privada a la que sólo asisten personas de los rangos más altos, un general de división desplazado desde la otra punta de la galaxia le hace entrega de un documento y un distintivo, mientras dice: General de división " & Perfil_Nombre & ", sea bienvenido al grupo más selecto de todo el proyecto. A partir de ahora se dedicará a labores más elevadas como la planificación de estrategias, o la toma de decisiones sobre nuestros próximos objetivos, aunque, si lo desea, puede realizar alguna misión de combate del tipo que más le guste. A partir de ahora es dueño de sus actos. Felicidades.  "
             End Select
             'Bonus de créditos en algunos ascensos.
-            If Perfil_Rango > 1 Then Perfil_Créditos += 700 * Perfil_Rango
+            If Perfil_Rango > 1 Then Perfil_Créditos += SueldoBase * Perfil_Rango
 
             Leer("Ascenso: " & Texto, False)
             MsgBox(Texto, , "Ascenso")
