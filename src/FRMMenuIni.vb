@@ -189,7 +189,7 @@ Public Class FRMMenuIni
         Dim PosClave As Integer
 
         Dim ParteObjetos As String() 'Cada uno de los objetos
-        Dim CadenaOjetos As String() 'Cada uno de los objetos
+        Dim CadenaObjetos As String() 'Cada uno de los objetos
         Dim Aux As TObjeto
 
 
@@ -255,11 +255,11 @@ Public Class FRMMenuIni
         ' An empty field leaves the list empty. Otherwise the items are '|'-separated, each parsed
         ' by TObjeto.FromString.
         If ParteObjetos(PosClave) <> "" Then
-            CadenaOjetos = Split(ParteObjetos(PosClave), "|")
+            CadenaObjetos = Split(ParteObjetos(PosClave), "|")
 
-            For B As Integer = 0 To CadenaOjetos.Length - 1
+            For B As Integer = 0 To CadenaObjetos.Length - 1
                 Aux = New TObjeto("", True, False, False)
-                Aux.FromString(CadenaOjetos(B))
+                Aux.FromString(CadenaObjetos(B))
                 Inventario.Add(Aux)
             Next
         End If
@@ -268,13 +268,13 @@ Public Class FRMMenuIni
         PosClave = PosClave + 1
         Almacén.Clear()
         If ParteObjetos(PosClave) <> "" Then
-            Dim CadenaAlmacéen As String() 'Cada uno de los objetos
+            Dim CadenaAlmacén As String() 'Cada uno de los objetos
             Dim AuxAlmacén As TObjeto
-            CadenaAlmacéen = Split(ParteObjetos(PosClave), "|")
+            CadenaAlmacén = Split(ParteObjetos(PosClave), "|")
 
-            For B As Integer = 0 To CadenaAlmacéen.Length - 1
+            For B As Integer = 0 To CadenaAlmacén.Length - 1
                 AuxAlmacén = New TObjeto("", True, False, False)
-                AuxAlmacén.FromString(CadenaAlmacéen(B))
+                AuxAlmacén.FromString(CadenaAlmacén(B))
                 Almacén.Add(AuxAlmacén)
             Next
         End If
