@@ -296,7 +296,7 @@ Public Class FRMMenuIni
         ' Cycles 1, 2, 3, 1. Choose is 1-based, so the value indexes the captions directly.
         If GradoDificultad > 3 Then GradoDificultad = 1
 
-        Button3.Text = Choose(CDbl(GradoDificultad), "Dificultad: fácil", "Dificultad: intermedia", "Dificultad: difícil")
+        Button3.Text = Choose(GradoDificultad, "Dificultad: fácil", "Dificultad: intermedia", "Dificultad: difícil")
 
         Soni = Engi.Play2D("Mensajes\MsgI3" & GradoDificultad & ".wav", False, False)
 
@@ -467,7 +467,7 @@ Public Class FRMMenuIni
 
         If (Qué < 1 Or Qué > 7) Then Exit Sub
         If Qué = 3 Then
-            Soni = Engi.Play2D("Mensajes\Msgi" & Qué & CStr(GradoDificultad) & ".wav", False, False)
+            Soni = Engi.Play2D("Mensajes\Msgi" & Qué & GradoDificultad & ".wav", False, False)
         Else
             Soni = Engi.Play2D("Mensajes\Msgi" & Qué & ".wav", False, False)
         End If
